@@ -6,7 +6,7 @@ Module 全角クリップボードコピー
     Public Declare Function GlobalAlloc Lib "kernel32" (ByVal uFlag As Integer, ByVal dwBytes As Integer) As IntPtr
     Public Declare Function GlobalLock Lib "kernel32" (ByVal hMem As IntPtr) As IntPtr
     Public Declare Function GlobalUnlock Lib "kernel32" (ByVal hMem As IntPtr) As IntPtr
-    Public Declare Function lstrcpy Lib "kernel32" Alias "lstrcpyA" (ByVal lpString1 As IntPtr, ByVal lpString2 As String) As IntPtr
+    Public Declare Function lstrcpy Lib "kernel32" Alias "lstrcpyA" (ByVal lpString1 As IntPtr, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpString2 As String) As IntPtr
     Public Const GMEM_MOVEABLE As Int32 = &H2
     Public Const GMEM_ZEROINIT As Int32 = &H40
     Public Const GHND As Int32 = (GMEM_MOVEABLE Or GMEM_ZEROINIT)
