@@ -91,7 +91,10 @@ Module 主要処理ルーチン
         Dim xXMLNode1 As MSXML2.IXMLDOMNode
         Dim xXMLNode2 As MSXML2.IXMLDOMNodeList
         Dim URL As String
-        URL = "https://elaws.e-gov.go.jp/api/1/articles;lawNum="
+        ' The API's address, up to /api/1, can be set in ELAWS_API.
+        URL = Environ("ELAWS_API")
+        If URL = "" Then URL = "https://elaws.e-gov.go.jp/api/1"
+        URL = URL + "/articles;lawNum="
         ' Law number and article are Japanese text and are percent-encoded as UTF-8 bytes.
         URL = URL + encodeUTF8(LawNum)
         URL = URL + ";article="
