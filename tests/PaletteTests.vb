@@ -152,6 +152,18 @@ Public Class PaletteTests
     End Sub
 
     <Fact>
+    Public Sub PreviousArticleStaysAtTheFirstArticle()
+        LookUp("1")
+        StepTo("前条", "第一条", "この見本は、所得の見本について")
+    End Sub
+
+    <Fact>
+    Public Sub PreviousArticleFindsTheLargestOfManyBranches()
+        LookUp("3")
+        StepTo("前条", "第二条の六", "枝番号の見本の五。")
+    End Sub
+
+    <Fact>
     Public Sub ClosingDeletesTheArticleFile()
         LookUp("1")
         Palette.Close()
