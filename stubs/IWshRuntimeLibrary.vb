@@ -1,6 +1,5 @@
 ' Stand-in for the Windows Script Host shell object (ProgId WScript.Shell): a plain stand-in
 ' that prints the keys it is sent on standard output.
-Imports System.Runtime.InteropServices
 
 Namespace IWshRuntimeLibrary
     <ProgId("WScript.Shell")>

@@ -1,6 +1,5 @@
 ' Stand-in for the COM library MSXML2 (Microsoft XML 6.0): the HTTP request and the DOM types the
 ' palette uses, handing on to the framework's HTTP client and to System.Xml.
-Imports System.Xml
 
 Namespace MSXML2
     Public Class XMLHTTP60

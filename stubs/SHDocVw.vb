@@ -1,13 +1,8 @@
 ' Stand-in for SHDocVw (Microsoft Internet Controls): a plain stand-in for the Internet Explorer
 ' browser. It shows nothing; Navigate prints the address it is given on standard output.
-Imports System.Runtime.InteropServices
 
 Namespace SHDocVw
     Public Enum tagREADYSTATE
-        READYSTATE_UNINITIALIZED = 0
-        READYSTATE_LOADING = 1
-        READYSTATE_LOADED = 2
-        READYSTATE_INTERACTIVE = 3
         READYSTATE_COMPLETE = 4
     End Enum
 
