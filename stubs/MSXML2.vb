@@ -15,7 +15,14 @@ Namespace MSXML2
         Public Sub send()
             Dim Request As Net.HttpWebRequest = Net.WebRequest.Create(URL)
             Request.Method = Method
-            Using Response = Request.GetResponse(), Reader As New IO.StreamReader(Response.GetResponseStream(), Text.Encoding.UTF8)
+            ' As with MSXML, an HTTP error status is no exception: its page becomes responseText.
+            Dim Response As Net.WebResponse
+            Try
+                Response = Request.GetResponse()
+            Catch ex As Net.WebException When ex.Response IsNot Nothing
+                Response = ex.Response
+            End Try
+            Using Reader As New IO.StreamReader(Response.GetResponseStream(), Text.Encoding.UTF8)
                 responseText = Reader.ReadToEnd()
             End Using
         End Sub

@@ -1,6 +1,7 @@
 ' Stand-in for the e-Gov law API (version 1), its articles call only:
 '   GET …/api/1/articles;lawNum=<law number>;article=<article, e.g. 第十二条の三>
-' answered from the sample laws, in e-Gov's law XML, in the laws folder beside this program.
+' answered from the sample laws, in e-Gov's law XML, in the laws folder beside this program. Any
+' other address gets a 404 HTML page.
 ' Start it with the port to listen on, 127.0.0.1 only: ElawsApi.exe 8089
 Public Module ElawsApi
     Public Sub Main(ByVal Args As String())
@@ -9,8 +10,15 @@ Public Module ElawsApi
         Listener.Start()
         Do
             Dim Context = Listener.GetContext()
-            Dim Body = Text.Encoding.UTF8.GetBytes(Answer(Context.Request.RawUrl).ToString())
-            Context.Response.ContentType = "application/xml; charset=UTF-8"
+            Dim Page = "<html><body>404 Not Found</body></html>"
+            If Context.Request.RawUrl.Split(";"c)(0).EndsWith("/api/1/articles") Then
+                Page = Answer(Context.Request.RawUrl).ToString()
+                Context.Response.ContentType = "application/xml; charset=UTF-8"
+            Else
+                Context.Response.StatusCode = 404
+                Context.Response.ContentType = "text/html; charset=UTF-8"
+            End If
+            Dim Body = Text.Encoding.UTF8.GetBytes(Page)
             Context.Response.OutputStream.Write(Body, 0, Body.Length)
             Context.Response.Close()
         Loop
@@ -22,13 +30,10 @@ Public Module ElawsApi
     ''' </summary>
     Private Function Answer(ByVal RawUrl As String) As XElement
         Dim Values As New Dictionary(Of String, String)
-        Dim Parts = RawUrl.Split(";"c)
-        If Parts(0).EndsWith("/api/1/articles") Then
-            For Each Part In Parts.Skip(1)
-                Dim Pair = Part.Split({"="c}, 2)
-                If Pair.Length = 2 Then Values(Pair(0)) = Uri.UnescapeDataString(Pair(1))
-            Next
-        End If
+        For Each Part In RawUrl.Split(";"c).Skip(1)
+            Dim Pair = Part.Split({"="c}, 2)
+            If Pair.Length = 2 Then Values(Pair(0)) = Uri.UnescapeDataString(Pair(1))
+        Next
         Dim LawNum = "", ArticleTitle = ""
         Values.TryGetValue("lawNum", LawNum)
         Values.TryGetValue("article", ArticleTitle)
