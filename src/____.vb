@@ -419,9 +419,8 @@ lexit:
             LevelStack(L) = CPStack(L)
             If Len(ServerAccess(CurrentLawName, CurrentLawNumber, KanjiArticleNumber(LevelStack, L))) = 0 Then
                 Wk = CPStack(L)
-                ' Assigning a Double to an Integer rounds half to even, so (6 + 7) / 2 = 6.5
-                ' becomes 6.
-                CPStack(L) = (LPStack(L) + CPStack(L)) / 2
+                ' Integer division rounds down, toward the existing lower bound: (6 + 7) \ 2 = 6.
+                CPStack(L) = (LPStack(L) + CPStack(L)) \ 2
                 RPStack(L) = Wk
             Else
                 ProcessMonitoring(LevelStack, L)

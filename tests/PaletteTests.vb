@@ -160,7 +160,7 @@ Public Class PaletteTests
     <Fact>
     Public Sub PreviousArticleFindsTheLargestOfManyBranches()
         LookUp("3")
-        StepTo("前条", "第二条の六", "枝番号の見本の五。")
+        StepTo("前条", "第二条の十一", "枝番号の見本の十。")
     End Sub
 
     <Fact>
