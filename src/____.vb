@@ -275,10 +275,11 @@ lexit:
 
     ''' <summary>
     ''' Steps back until an article with text is found, skipping numbers for which the server
-    ''' returns nothing.
+    ''' returns nothing, up to the limit in StepGivesUp.
     ''' </summary>
     Private Sub 前条_Click(sender As Object, e As EventArgs) Handles 前条.Click
         Dim B As String
+        Dim Missing As Integer
         Dim NewNum = GetFormer(CurrentArticleNumber)
         Do
             条文番号.Text = NewNum
@@ -286,12 +287,14 @@ lexit:
             If B = "OK" Or B = "ERROR" Then
                 Exit Do
             End If
+            If StepGivesUp(Missing) Then Exit Do
             NewNum = GetFormer(NewNum)
         Loop
     End Sub
 
     Private Sub 次条_Click(sender As Object, e As EventArgs) Handles 次条.Click
         Dim B As String
+        Dim Missing As Integer
         Dim NewNum = GetLatter(CurrentArticleNumber)
         Do
             条文番号.Text = NewNum
@@ -299,9 +302,23 @@ lexit:
             If B = "OK" Or B = "ERROR" Then
                 Exit Do
             End If
+            If StepGivesUp(Missing) Then Exit Do
             NewNum = GetLatter(NewNum)
         Loop
     End Sub
+
+    ''' <summary>
+    ''' Counts a missing number for the step buttons. Past the law's last article, or when the
+    ''' server finds no article at all, every number is missing, so after 100 in a row the step
+    ''' gives up and the box shows the current article again.
+    ''' </summary>
+    Private Function StepGivesUp(ByRef Missing As Integer) As Boolean
+        Missing += 1
+        If Missing < 100 Then Return False
+        条文番号.Text = CurrentArticleNumber
+        Beep()
+        Return True
+    End Function
 
     ''' <summary>
     ''' Finds the article before CAN. CAN must start with 第X条, optionally followed by のY parts, up
@@ -474,7 +491,7 @@ lexit:
                     ProcessMonitoring(LevelStack, L)
                     If L = 1 Then
                         ' At the top level the incremented number is returned even if it does not
-                        ' exist; the click handler then keeps stepping.
+                        ' exist; the click handler then keeps stepping, up to its limit.
                         Exit Do
                     Else
                         LevelStack(L) = 0

@@ -83,7 +83,7 @@ Module 主要処理ルーチン
 
     ''' <summary>
     ''' The request is synchronous because the third argument to open is False. Returns an empty
-    ''' string when the result code is not "0".
+    ''' string when the result code is missing or not "0".
     ''' </summary>
     Public Function ServerAccess(ByVal LawName As String, ByVal LawNum As String, ByVal ArticleNum As String) As String
         Dim xhr As New MSXML2.XMLHTTP60
@@ -104,7 +104,9 @@ Module 主要処理ルーチン
         xDoc = New MSXML2.DOMDocument60
         xDoc.async = False
         xDoc.loadXML(xhr.responseText)
-        If xDoc.selectSingleNode("//DataRoot/Result/Code").text = "0" Then
+        ' An error page or any other body that is not the API's XML has no result code.
+        xXMLNode1 = xDoc.selectSingleNode("//DataRoot/Result/Code")
+        If xXMLNode1 IsNot Nothing AndAlso xXMLNode1.text = "0" Then
             xXMLNode1 = xDoc.selectSingleNode("//DataRoot/ApplData/LawContents/Article")
             xXMLNode2 = xXMLNode1.childNodes
             ServerAccess = XMLtoHTML(LawName, LawNum, xXMLNode2)

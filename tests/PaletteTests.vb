@@ -164,6 +164,24 @@ Public Class PaletteTests
     End Sub
 
     <Fact>
+    Public Sub StepsGiveUpWhenNoArticleIsFound()
+        LookUp("12-3")
+        Assert.Equal("", Printed(Sub() Click("次条")))
+        Assert.Equal("第十二条の三", Palette.条文番号.Text)
+        ' The server now answers with an HTML error page.
+        Dim Api = Environ("ELAWS_API")
+        Environment.SetEnvironmentVariable("ELAWS_API", Api.Replace("/api/1", "/error"))
+        Try
+            For Each Button In {"前条", "次条"}
+                Assert.Equal("", Printed(Sub() Click(Button)))
+                Assert.Equal("第十二条の三", Palette.条文番号.Text)
+            Next
+        Finally
+            Environment.SetEnvironmentVariable("ELAWS_API", Api)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ClosingDeletesTheArticleFile()
         LookUp("1")
         Palette.Close()
