@@ -355,6 +355,8 @@ Module 主要処理ルーチン
                 ' so parentheses inside quotes keep full size.
                 If quotep <> 0 And quotep < leftp Then
                     quotep = InStr(1, mytext, "」")
+                    ' An unclosed quote runs to the end of the text.
+                    If quotep = 0 Then quotep = Len(mytext)
                     MakeParenSmaller = MakeParenSmaller + Mid(mytext, 1, quotep)
                     mytext = Mid(mytext, quotep + 1)
                 Else
@@ -425,6 +427,8 @@ Module 主要処理ルーチン
                                 Exit Do
                         End Select
                     Loop
+                    ' At the end of the text the collected characters are kept as well.
+                    If Len(mytext) < 1 Then GetUntilRightParen = GetUntilRightParen + str1
                 Case "ｉ", "ｖ", "ｘ"
                     str1 = Left(mytext, 1)
                     mytext = Mid(mytext, 2)
@@ -448,6 +452,8 @@ Module 主要処理ルーチン
                                 Exit Do
                         End Select
                     Loop
+                    ' At the end of the text the collected characters are kept as well.
+                    If Len(mytext) < 1 Then GetUntilRightParen = GetUntilRightParen + str1
                 Case Else
                     GetUntilRightParen = GetUntilRightParen + Left(mytext, 1)
                     mytext = Mid(mytext, 2)

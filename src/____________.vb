@@ -32,6 +32,7 @@ Module 全角クリップボードコピー
         If OpenClipboard(CType(0, IntPtr)) = False Then
         ElseIf EmptyClipboard() = False Then
             'エラー終了
+            CloseClipboard()
         Else
             ' The extra byte holds the terminating zero, so "税法" (4 bytes) gets 5 bytes; GHND
             ' zero-fills the block as well.

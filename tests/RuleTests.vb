@@ -35,6 +35,7 @@ Public Class RuleTests
     <InlineData("住所（仮のもの）を", "住所<font size=-1 color=""royalblue"">（仮のもの）</font>を")>
     <InlineData("第一号（定義（見本者））に", "第一号<font size=-1 color=""royalblue"">（定義（見本者））</font>に")>
     <InlineData("「見本（例）」による", "「見本（例）」による")>
+    <InlineData("「見本（例）による", "「見本（例）による")>
     <InlineData("見本（未完", "見本<font size=-1 color=""royalblue"">（未完</font>")>
     Public Sub MakeParenSmallerShrinksWordingGroupsOnly(ByVal Text As String, ByVal Html As String)
         Assert.Equal(Html, MakeParenSmaller(Text, "royalblue"))
