@@ -21,7 +21,6 @@ Public Class パレット
         End If
         If 条文モード.Checked Then
             Dim fn As Integer
-            Dim V As Object
             fn = FreeFile()
             ' The same file is overwritten on every lookup and deleted when the form closes.
             datFile = My.Application.Info.DirectoryPath & "\temptemptemp.html"

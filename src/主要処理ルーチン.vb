@@ -88,8 +88,8 @@ Module 主要処理ルーチン
     Public Function ServerAccess(ByVal LawName As String, ByVal LawNum As String, ByVal ArticleNum As String) As String
         Dim xhr As New MSXML2.XMLHTTP60
         Dim xDoc As MSXML2.DOMDocument60
-        Dim xXMLNode1 As MSXML2.IXMLDOMNode
-        Dim xXMLNode2 As MSXML2.IXMLDOMNodeList
+        Dim xXMLNode As MSXML2.IXMLDOMNode
+        Dim xXMLNodeList As MSXML2.IXMLDOMNodeList
         Dim URL As String
         ' The API's address, up to /api/1, can be set in ELAWS_API.
         URL = Environ("ELAWS_API")
@@ -105,11 +105,11 @@ Module 主要処理ルーチン
         xDoc.async = False
         xDoc.loadXML(xhr.responseText)
         ' An error page or any other body that is not the API's XML has no result code.
-        xXMLNode1 = xDoc.selectSingleNode("//DataRoot/Result/Code")
-        If xXMLNode1 IsNot Nothing AndAlso xXMLNode1.text = "0" Then
-            xXMLNode1 = xDoc.selectSingleNode("//DataRoot/ApplData/LawContents/Article")
-            xXMLNode2 = xXMLNode1.childNodes
-            ServerAccess = XMLtoHTML(LawName, LawNum, xXMLNode2)
+        xXMLNode = xDoc.selectSingleNode("//DataRoot/Result/Code")
+        If xXMLNode IsNot Nothing AndAlso xXMLNode.text = "0" Then
+            xXMLNode = xDoc.selectSingleNode("//DataRoot/ApplData/LawContents/Article")
+            xXMLNodeList = xXMLNode.childNodes
+            ServerAccess = XMLtoHTML(LawName, LawNum, xXMLNodeList)
         Else
             ServerAccess = ""
         End If
@@ -179,9 +179,7 @@ Module 主要処理ルーチン
     End Function
 
     Public Function Paint(ByVal T As String, ByVal Color As String) As String
-        Dim output As String
-        output = "<font color=""" + Color + """>" + T + "</font>"
-        Paint = output
+        Paint = "<font color=""" + Color + """>" + T + "</font>"
     End Function
 
     'Levelを末尾とせず最下位とする
@@ -341,7 +339,7 @@ Module 主要処理ルーチン
     Public Function MakeParenSmaller(ByVal mytext As String, ByVal ModeColor As String) As String
         Dim leftp As Long
         Dim quotep As Long
-        Dim rrr As String
+        Dim rest As String
         Dim judge As Boolean
         MakeParenSmaller = ""
         Do Until False
@@ -361,14 +359,14 @@ Module 主要処理ルーチン
                     mytext = Mid(mytext, quotep + 1)
                 Else
                     Dim s1 As String = Left(mytext, leftp - 1)
-                    Dim s2 As String = GetUntilRightParen(Mid(mytext, leftp + 1), rrr, judge)
+                    Dim s2 As String = GetUntilRightParen(Mid(mytext, leftp + 1), rest, judge)
                     ' judge True means the group was a bare number, so it stays at normal size.
                     If judge Then
                         MakeParenSmaller = MakeParenSmaller + s1 + "（" + s2
                     Else
                         MakeParenSmaller = MakeParenSmaller + s1 + "<font size=-1 color=""" + ModeColor + """>（" + s2 + "</font>"
                     End If
-                    mytext = rrr
+                    mytext = rest
                 End If
             End If
         Loop
@@ -381,7 +379,7 @@ Module 主要処理ルーチン
     ''' </summary>
     Public Function GetUntilRightParen(ByVal mytext As String, ByRef RR As String, ByRef NumFlag As Boolean) As String
         Dim str1 As String
-        Dim RRR As String
+        Dim rest As String
         Dim judge As Boolean
         Dim c As String
         GetUntilRightParen = ""
@@ -392,8 +390,8 @@ Module 主要処理ルーチン
                 Case "（"
                     ' The nested group is taken whole and its number flag is discarded, so an
                     ' inner number never marks the outer group.
-                    GetUntilRightParen = GetUntilRightParen + "（" + GetUntilRightParen(Mid(mytext, 2), RRR, judge)
-                    mytext = RRR
+                    GetUntilRightParen = GetUntilRightParen + "（" + GetUntilRightParen(Mid(mytext, 2), rest, judge)
+                    mytext = rest
                 Case "）"
                     GetUntilRightParen = GetUntilRightParen + "）"
                     RR = Mid(mytext, 2)

@@ -26,7 +26,7 @@ Module 全角クリップボードコピー
     ''' </summary>
     Function CopyText(ByVal str As String) As Boolean
         Dim vRtn As Boolean = False
-        Dim hGobalMemory As IntPtr
+        Dim hGlobalMemory As IntPtr
         Dim lpGlobalMemory As IntPtr
         Dim SIZE As Integer
         If OpenClipboard(CType(0, IntPtr)) = False Then
@@ -38,15 +38,15 @@ Module 全角クリップボードコピー
             ' zero-fills the block as well.
             SIZE = LenB(str) + 1
             '確保したいメモリー領域のサイズを引数に渡す
-            hGobalMemory = GlobalAlloc(GHND, SIZE)
-            lpGlobalMemory = GlobalLock(hGobalMemory)
+            hGlobalMemory = GlobalAlloc(GHND, SIZE)
+            lpGlobalMemory = GlobalLock(hGlobalMemory)
             '文字列を書き込む
             lstrcpy(lpGlobalMemory, str)
 
             'メモリーブロックのロックを解除
-            GlobalUnlock(hGobalMemory)
+            GlobalUnlock(hGlobalMemory)
             '取得したハンドルをクリップボードに貼り付け
-            SetClipboardData(CF_TEXT, hGobalMemory)
+            SetClipboardData(CF_TEXT, hGlobalMemory)
             'クリップボードを閉じる
             CloseClipboard()
             'ここまでくれば成功

@@ -1,7 +1,7 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The palette's jobs, each through the program's own start and buttons.
+''' What the palette does, each through the program's own start and buttons.
 ''' </summary>
 Public Class PaletteTests
     Implements IDisposable
